@@ -2,7 +2,7 @@ Option Explicit On
 Option Strict On
 Option Infer Off
 
-Imports MIDETRA.DTM.PrivateFunctions
+Imports IKS.DTM.PrivateFunctions
 Imports JALDETO.GUI
 
 Imports IXRIRIO.TurboDataSet

@@ -1,5 +1,5 @@
 Option Explicit On
-Imports MIDETRA.DTM.PrivateFunctions
+Imports IKS.DTM.PrivateFunctions
 Imports IXRIRIO
 Imports JALDETO.GUI
 

@@ -8,7 +8,7 @@ Imports JALDETO
 Imports JALDETO.GUI
 
 Imports System.Globalization
-Imports MIDETRA.DTM.PrivateFunctions
+Imports IKS.DTM.PrivateFunctions
 
 Namespace Conversion
 Public Class CGdcDateConversion

@@ -5,7 +5,7 @@ Imports IXRIRIO
 Imports JALDETO
 Imports JALDETO.GUI
 
-Imports MIDETRA.DTM.PrivateFunctions
+Imports IKS.DTM.PrivateFunctions
 Imports IXRIRIO.CommonTools2
 
 Namespace Conversion

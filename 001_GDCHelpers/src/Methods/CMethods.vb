@@ -1,6 +1,6 @@
 Option Explicit On
 
-Imports MIDETRA.DTM.PrivateFunctions
+Imports IKS.DTM.PrivateFunctions
 
 Namespace Methods
 Public Class CMethods

@@ -94,7 +94,7 @@ Public Class CValidation
             ' as 0.
             Select Case a_args(Number_data_sets_unit.ArgsID).IntValue
 
-                Case VALUE_MM
+                Case CValidation.VALUE_MM
                     Value_mm = a_args(Caliber_unit.ArgsID).DoubleValue
 
                 Case TABLE_MM_INCH
