@@ -13,10 +13,6 @@ Public Class CDeviceDetectionTests
         Return dialog
     End Function
 
-    Private Shared Sub ClickNext(ByVal a_dialog As Control)
-        FindControl(Of CJaldetoProgressBar)(a_dialog, "CJaldetoProgressBar1").NextButton.PerformClick()
-    End Sub
-
     <Fact>
     Public Sub CNumber_MatchingPresetsAreWrittenAndHandedOn()
         ' Block 1 (4..9): target, header "2;1;1", preset 10 if character 5 is A or B, preset 20 if

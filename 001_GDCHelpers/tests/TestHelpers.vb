@@ -1,5 +1,6 @@
 Imports System.IO
 Imports IKS.DTM.PrivateFunctions
+Imports JALDETO.GUI
 
 ''' <summary>The frame's part in the tests: arguments and environment as the runtime hands them in.</summary>
 Friend Module TestHelpers
@@ -34,6 +35,10 @@ Friend Module TestHelpers
     Friend Function FindControl(Of T As Control)(ByVal a_parent As Control, ByVal a_name As String) As T
         Return CType(a_parent.Controls.Find(a_name, True)(0), T)
     End Function
+
+    Friend Sub ClickNext(ByVal a_dialog As Control)
+        FindControl(Of CJaldetoProgressBar)(a_dialog, "CJaldetoProgressBar1").NextButton.PerformClick()
+    End Sub
 
     ''' <summary>Types a_text into the input of a_control, as the user does.</summary>
     Friend Sub TypeInto(ByVal a_control As Control, ByVal a_text As String)

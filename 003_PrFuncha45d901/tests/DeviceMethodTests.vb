@@ -5,10 +5,6 @@ Imports PrFunc_ha45d901.Methods
 ''' <summary>SetServicePassword and ResetPBCounter, driven through their progress bars.</summary>
 Public Class DeviceMethodTests
 
-    Private Shared Sub ClickNext(ByVal a_dialog As Control)
-        FindControl(Of CJaldetoProgressBar)(a_dialog, "CJaldetoProgressBar1").NextButton.PerformClick()
-    End Sub
-
     Private Shared Function PasswordArgs() As IFunctionArgument()
         Return {New CFunctionArgument("1290", "Service password", "0000", "", "", "1290_16")}
     End Function

@@ -57,33 +57,24 @@ Namespace JALDETO.GUI
         End Sub
     End Class
 
-    ''' <summary>A dialog with a caption, a page and the progress bar, handed to the frame.</summary>
-    Public Class CJaldetoAuxGUIMethod
+    ''' <summary>What the dialogs handed to the frame share: their arguments, environment and translator.</summary>
+    Public MustInherit Class CJaldetoAuxGUIBase
         Inherits UserControl
         Implements IExternGUIControl
 
         Public Event UpdateData() Implements IExternGUIControl.UpdateData
 
-        Protected WithEvents CJaldetoProgressBar1 As New CJaldetoProgressBar
-        ''' <summary>The device that the environment holds, or Nothing when none is connected.</summary>
-        Protected WithEvents ICommunication As IKS.DTM.PrivateFunctions.ICommunication
-        Private ReadOnly m_CaptionLabel As New Label With {.Dock = DockStyle.Top, .Height = 32, .Font = New Font("Arial", 9.5!, FontStyle.Bold)}
         Private m_Args() As IFunctionArgument
         Private m_Env As IAppEnvironment
-        Private m_Translator As CJaldetoPrivateGUITranslator
-        Private m_TranslatorKey As String = ""
+        Private ReadOnly m_Translator As CJaldetoPrivateGUITranslator
 
-        Public Sub New()
-            Controls.Add(CJaldetoProgressBar1)
-            Controls.Add(m_CaptionLabel)
+        Protected Sub New()
         End Sub
 
-        Public Sub New(ByVal a_args() As IFunctionArgument, ByVal a_env As IAppEnvironment)
-            Me.New()
+        Protected Sub New(ByVal a_args() As IFunctionArgument, ByVal a_env As IAppEnvironment)
             m_Args = a_args
             m_Env = a_env
             m_Translator = New CJaldetoPrivateGUITranslator(a_env)
-            If TypeOf a_env Is CAppEnvironment Then ICommunication = CType(a_env, CAppEnvironment).Communication
         End Sub
 
         Public ReadOnly Property FunctionArguments() As IFunctionArgument()
@@ -103,6 +94,56 @@ Namespace JALDETO.GUI
                 Return m_Translator
             End Get
         End Property
+
+        Public Overridable Sub SetLanguage(ByVal a_strLanguage As String) Implements IExternGUIControl.SetLanguage
+            m_Translator.RunTranslation(a_strLanguage)
+        End Sub
+
+        ''' <summary>Hands the dialog's argument values on to the given arguments.</summary>
+        Public Overridable Sub UpdateDataFromExternalControl(ByVal a_parameters() As IFunctionArgument, ByVal a_env As IAppEnvironment) Implements IExternGUIControl.UpdateDataFromExternalControl
+            For i As Integer = 0 To Math.Min(m_Args.Length, a_parameters.Length) - 1
+                If m_Args(i) IsNot a_parameters(i) Then
+                    a_parameters(i).Value = m_Args(i).Value
+                    a_parameters(i).ParameterFlags = m_Args(i).ParameterFlags
+                End If
+            Next
+        End Sub
+
+        Public Overridable Sub UpdateDataToExternalControl(ByVal a_parameters() As IFunctionArgument, ByVal a_env As IAppEnvironment) Implements IExternGUIControl.UpdateDataToExternalControl
+            m_Args = a_parameters
+            m_Env = a_env
+        End Sub
+
+        Public Overridable Function Close() As Boolean Implements IExternGUIControl.Close
+            Return True
+        End Function
+
+        Public Sub RaiseUpdateDataEvent()
+            RaiseEvent UpdateData()
+        End Sub
+    End Class
+
+    ''' <summary>A dialog with a caption, a page and the progress bar, handed to the frame.</summary>
+    Public Class CJaldetoAuxGUIMethod
+        Inherits CJaldetoAuxGUIBase
+
+        Protected WithEvents CJaldetoProgressBar1 As New CJaldetoProgressBar
+        ''' <summary>The device that the environment holds, or Nothing when none is connected.</summary>
+        Protected WithEvents ICommunication As IKS.DTM.PrivateFunctions.ICommunication
+        Private ReadOnly m_CaptionLabel As New Label With {.Dock = DockStyle.Top, .Height = 32, .Font = New Font("Arial", 9.5!, FontStyle.Bold)}
+        Private m_TranslatorKey As String = ""
+
+        Public Sub New()
+            Controls.Add(CJaldetoProgressBar1)
+            Controls.Add(m_CaptionLabel)
+        End Sub
+
+        Public Sub New(ByVal a_args() As IFunctionArgument, ByVal a_env As IAppEnvironment)
+            MyBase.New(a_args, a_env)
+            Controls.Add(CJaldetoProgressBar1)
+            Controls.Add(m_CaptionLabel)
+            If TypeOf a_env Is CAppEnvironment Then ICommunication = CType(a_env, CAppEnvironment).Communication
+        End Sub
 
         Public Property Caption() As String
             Get
@@ -131,9 +172,9 @@ Namespace JALDETO.GUI
             End Set
         End Property
 
-        Public Overridable Sub SetLanguage(ByVal a_strLanguage As String) Implements IExternGUIControl.SetLanguage
-            m_Translator.RunTranslation(a_strLanguage)
-            If m_TranslatorKey <> "" Then Caption = m_Translator.GetEntry(m_TranslatorKey)
+        Public Overrides Sub SetLanguage(ByVal a_strLanguage As String)
+            MyBase.SetLanguage(a_strLanguage)
+            If m_TranslatorKey <> "" Then Caption = Translator.GetEntry(m_TranslatorKey)
         End Sub
 
         Protected Overridable Sub StateChanged(ByVal a_button As CJaldetoButton, ByVal a_newState As Integer)
@@ -141,24 +182,6 @@ Namespace JALDETO.GUI
 
         Private Sub CJaldetoProgressBar1_StateChanged(ByVal a_button As CJaldetoButton, ByVal a_newState As Integer) Handles CJaldetoProgressBar1.StateChanged
             StateChanged(a_button, a_newState)
-        End Sub
-
-        ''' <summary>Hands the dialog's argument values on to the given arguments.</summary>
-        Public Overridable Sub UpdateDataFromExternalControl(ByVal a_parameters() As IFunctionArgument, ByVal a_env As IAppEnvironment) Implements IExternGUIControl.UpdateDataFromExternalControl
-            CopyArguments(m_Args, a_parameters)
-        End Sub
-
-        Public Overridable Sub UpdateDataToExternalControl(ByVal a_parameters() As IFunctionArgument, ByVal a_env As IAppEnvironment) Implements IExternGUIControl.UpdateDataToExternalControl
-            m_Args = a_parameters
-            m_Env = a_env
-        End Sub
-
-        Public Overridable Function Close() As Boolean Implements IExternGUIControl.Close
-            Return True
-        End Function
-
-        Public Sub RaiseUpdateDataEvent()
-            RaiseEvent UpdateData()
         End Sub
 
         Protected Overridable Sub ICommunication_ErrorAsyncEvent(ByVal a_args As ICommunicationItemEventArgs) Handles ICommunication.ErrorAsyncEvent
@@ -169,70 +192,22 @@ Namespace JALDETO.GUI
 
         Protected Overridable Sub ICommunication_WriteAsyncEvent(ByVal a_args As ICommunicationItemEventArgs) Handles ICommunication.WriteAsyncEvent
         End Sub
-
-        Friend Shared Sub CopyArguments(ByVal a_from() As IFunctionArgument, ByVal a_to() As IFunctionArgument)
-            For i As Integer = 0 To Math.Min(a_from.Length, a_to.Length) - 1
-                If a_from(i) IsNot a_to(i) Then
-                    a_to(i).Value = a_from(i).Value
-                    a_to(i).ParameterFlags = a_from(i).ParameterFlags
-                End If
-            Next
-        End Sub
     End Class
 
     ''' <summary>A dialog page without the progress bar, handed to the frame.</summary>
     Public Class CJaldetoAuxPrivateGUI
-        Inherits UserControl
-        Implements IExternGUIControl
+        Inherits CJaldetoAuxGUIBase
 
-        Public Event UpdateData() Implements IExternGUIControl.UpdateData
         Public Event UpdateDataToExternalControlFinished()
 
-        Private m_Args() As IFunctionArgument
-        Private m_Env As IAppEnvironment
-        Private ReadOnly m_Translator As CJaldetoPrivateGUITranslator
-
         Public Sub New(ByVal a_args() As IFunctionArgument, ByVal a_env As IAppEnvironment)
-            m_Args = a_args
-            m_Env = a_env
-            m_Translator = New CJaldetoPrivateGUITranslator(a_env)
+            MyBase.New(a_args, a_env)
         End Sub
 
-        Public ReadOnly Property FunctionArguments() As IFunctionArgument()
-            Get
-                Return m_Args
-            End Get
-        End Property
-
-        Public ReadOnly Property AppEnvironment() As IAppEnvironment
-            Get
-                Return m_Env
-            End Get
-        End Property
-
-        Public ReadOnly Property Translator() As CJaldetoPrivateGUITranslator
-            Get
-                Return m_Translator
-            End Get
-        End Property
-
-        Public Overridable Sub SetLanguage(ByVal a_strLanguage As String) Implements IExternGUIControl.SetLanguage
-            m_Translator.RunTranslation(a_strLanguage)
-        End Sub
-
-        Public Overridable Sub UpdateDataFromExternalControl(ByVal a_parameters() As IFunctionArgument, ByVal a_env As IAppEnvironment) Implements IExternGUIControl.UpdateDataFromExternalControl
-            CJaldetoAuxGUIMethod.CopyArguments(m_Args, a_parameters)
-        End Sub
-
-        Public Overridable Sub UpdateDataToExternalControl(ByVal a_parameters() As IFunctionArgument, ByVal a_env As IAppEnvironment) Implements IExternGUIControl.UpdateDataToExternalControl
-            m_Args = a_parameters
-            m_Env = a_env
+        Public Overrides Sub UpdateDataToExternalControl(ByVal a_parameters() As IFunctionArgument, ByVal a_env As IAppEnvironment)
+            MyBase.UpdateDataToExternalControl(a_parameters, a_env)
             RaiseEvent UpdateDataToExternalControlFinished()
         End Sub
-
-        Public Overridable Function Close() As Boolean Implements IExternGUIControl.Close
-            Return True
-        End Function
     End Class
 
 End Namespace
