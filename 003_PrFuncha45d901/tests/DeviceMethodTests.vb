@@ -54,6 +54,27 @@ Public Class DeviceMethodTests
     End Sub
 
     <Fact>
+    Public Sub SetServicePassword_ErrorCompletionShowsTheError()
+        ' The device refuses a write without a communication item.
+        Dim args As IFunctionArgument() = {New CFunctionArgument("1290", "Service password", "0000")}
+        Dim env As CAppEnvironment = MakeEnv()
+        env.Communication = New CSimulatedHARTDevice
+        Dim dialog As Control = CType(CMethods.SetServicePassword(args, env), Control)
+
+        Using output As New ConsoleCapture
+            ClickNext(dialog)
+            TypeInto(FindControl(Of Control)(dialog, "Pwd_Password"), "4711")
+            ClickNext(dialog)
+            PumpUntil(Function() output.Text.Contains("device: close connection"))
+
+            Assert.Contains("[Communication Error] Error reading/writing ", output.Text)
+            Assert.DoesNotContain("The service password has been set.", output.Text)
+        End Using
+        Assert.Equal("0000", args(0).Value)
+        Assert.Equal(1, FindControl(Of CJaldetoProgressBar)(dialog, "CJaldetoProgressBar1").State)
+    End Sub
+
+    <Fact>
     Public Sub ResetPBCounter_OKWritesTheResetCommand()
         Dim env As CAppEnvironment = MakeEnv("OK")
         env.Communication = New CSimulatedHARTDevice
