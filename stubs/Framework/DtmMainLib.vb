@@ -6,11 +6,8 @@ Imports Microsoft.Win32
 Namespace DtmMainLib.DtmMain
 
     Public Class CDtmMainPrototypeHART
-        Private ReadOnly m_InstallationPath As String
-
-        ''' <summary>The flag is taken as the FDT base takes it; this stand-in has no use for it.</summary>
+        ''' <summary>Both are taken as the FDT base takes them; this stand-in has no use for them.</summary>
         Public Sub New(ByVal a_installationPath As String, ByVal a_flag As Boolean)
-            m_InstallationPath = a_installationPath
         End Sub
 
         ''' <summary>Nothing until the frame gives the DTM its runtime context.</summary>
@@ -45,8 +42,9 @@ Namespace IKS.DTM.FDT.Runtime
         Private Const DTM_KEY As String = "Software\FDT\DTM"
 
         Public Shared Sub Register(ByVal a_type As Type, ByVal a_protocol As RTCommProtocolId)
-            Using key As RegistryKey = Registry.CurrentUser.CreateSubKey(DTM_KEY & "\" & ProgIdOf(a_type))
-                key.SetValue("ProgId", ProgIdOf(a_type))
+            Dim progId As String = ProgIdOf(a_type)
+            Using key As RegistryKey = Registry.CurrentUser.CreateSubKey(DTM_KEY & "\" & progId)
+                key.SetValue("ProgId", progId)
                 key.SetValue("Protocol", a_protocol.ToString())
                 key.SetValue("Assembly", a_type.Assembly.FullName)
             End Using
