@@ -78,6 +78,13 @@ Public Class CResetPBCounter
         Me.ICommunication.closeConnection()
     End Sub
 
+    Protected Overrides Sub ICommunication_ErrorAsyncEvent(ByVal a_args As ICommunicationItemEventArgs)
+        Me.ICommunication.abortAllAsync()
+        Me.ICommunication.closeConnection()
+        CLibTypes.ShowCommunicationError(Me.AppEnvironment, a_args)
+        CJaldetoProgressBar1.State = 0
+    End Sub
+
 #End Region
 
 End Class

@@ -104,11 +104,9 @@ Public Class CServicePassword
     Protected Overrides Sub ICommunication_ErrorAsyncEvent(ByVal a_args As ICommunicationItemEventArgs)
         Me.ICommunication.abortAllAsync()
         Me.ICommunication.closeConnection()
-        Me.AppEnvironment.ShowMessage("Error reading/writing " + a_args.Item _
-                                + vbNewLine + "Response Code: " + a_args.ResponseCode(0).ToString _
-                                + vbNewLine + "Error Message: " + a_args.ResponseCodeText _
-                                + vbNewLine + "Error Class: " + a_args.ResponseCodeClass.ToString, "Communication Error", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
+        CLibTypes.ShowCommunicationError(Me.AppEnvironment, a_args)
         CJaldetoProgressBar1.State = 1
+        StateChanged(Nothing, 1)
     End Sub
 
 #End Region

@@ -164,7 +164,7 @@ Public Class CSignalOutput
         Me.Controls.Add(m_CurrentMaxHART)
 
         ' All range minimum controls share one position, and all range maximum controls share
-        ' another, so these controls overlap.
+        ' another. UpdateCtrl makes only the pair of the selected variable visible.
         m_RangeMinFV = New ParameterControl.ParameterControl With {.ParameterId = FunctionArguments(PARAM_FLOW_VELOCITY_MIN).ID, .Location = New Point(268, 415), .Size = New Size(245, 30), .LabelWidth = 100}
         Me.Controls.Add(m_RangeMinFV)
         m_RangeMaxFV = New ParameterControl.ParameterControl With {.ParameterId = FunctionArguments(PARAM_FLOW_VELOCITY_MAX).ID, .Location = New Point(567, 415), .Size = New Size(245, 30), .LabelWidth = 100}
@@ -275,11 +275,16 @@ Public Class CSignalOutput
         m_SignalOutputCtrl.ToolTipTextCurrent100Percent = FunctionArguments(PARAM_CURRENT_MAX).Name
         m_SignalOutputCtrl.ErrorCurrent = FunctionArguments(PARAM_ERROR_CURRENT).DoubleValue * 1000
 
-        ' Codes not listed here assign nothing. The axis unit and the 0 % and 100 % values keep
-        ' whatever an earlier update set.
+        ' Codes not listed here assign nothing and show no range pair. The axis unit and the 0 %
+        ' and 100 % values keep whatever an earlier update set.
+        For Each rangeCtrl As Control In New Control() {m_RangeMinFV, m_RangeMaxFV, m_RangeMinVF, m_RangeMaxVF, m_RangeMinMF, m_RangeMaxMF, m_RangeMinTemp, m_RangeMaxTemp, m_RangeMinDiag, m_RangeMaxDiag, m_RangeMinConc, m_RangeMaxConc}
+            rangeCtrl.Visible = False
+        Next
         Select Case FunctionArguments(PARAM_DEVICE_VARIABLE_SELECTION).IntValue
             'Flow velocity
             Case 20
+                m_RangeMinFV.Visible = True
+                m_RangeMaxFV.Visible = True
                 ' The range strings are normalised first, because the implicit String-to-Double
                 ' conversion uses the current culture's decimal separator.
                 dRangeMin = PrepareStringForParsing(m_RangeMinFV.Value)
@@ -290,6 +295,8 @@ Public Class CSignalOutput
 
             'Volume flow
             Case 21
+                m_RangeMinVF.Visible = True
+                m_RangeMaxVF.Visible = True
                 dRangeMin = PrepareStringForParsing(m_RangeMinVF.Value)
                 dRangeMax = PrepareStringForParsing(m_RangeMaxVF.Value)
                 m_SignalOutputCtrl.XAxisUnit = FunctionArguments(PARAM_VOLUME_FLOW_MAX).Unit
@@ -297,6 +304,8 @@ Public Class CSignalOutput
                 m_SignalOutputCtrl.Value100Percent = PrepareStringForParsing(m_RangeMaxVF.Value)
 
             Case 22
+                m_RangeMinMF.Visible = True
+                m_RangeMaxMF.Visible = True
                 dRangeMin = PrepareStringForParsing(m_RangeMinMF.Value)
                 dRangeMax = PrepareStringForParsing(m_RangeMaxMF.Value)
                 m_SignalOutputCtrl.XAxisUnit = FunctionArguments(PARAM_MASS_FLOW_MIN).Unit
@@ -304,6 +313,8 @@ Public Class CSignalOutput
                 m_SignalOutputCtrl.Value100Percent = PrepareStringForParsing(m_RangeMaxMF.Value)
 
             Case 23
+                m_RangeMinTemp.Visible = True
+                m_RangeMaxTemp.Visible = True
                 dRangeMin = PrepareStringForParsing(m_RangeMinTemp.Value)
                 dRangeMax = PrepareStringForParsing(m_RangeMaxTemp.Value)
                 m_SignalOutputCtrl.XAxisUnit = FunctionArguments(PARAM_TEMP_MIN).Unit
@@ -312,6 +323,8 @@ Public Class CSignalOutput
 
             ' All four codes share the diagnostic range and its unit.
             Case 8, 9, 25, 31
+                m_RangeMinDiag.Visible = True
+                m_RangeMaxDiag.Visible = True
                 dRangeMin = PrepareStringForParsing(m_RangeMinDiag.Value)
                 dRangeMax = PrepareStringForParsing(m_RangeMaxDiag.Value)
                 m_SignalOutputCtrl.XAxisUnit = FunctionArguments(PARAM_DIAG_MIN).Unit
@@ -321,6 +334,8 @@ Public Class CSignalOutput
             ' This case uses the conductivity arguments with the m_RangeMinConc and m_RangeMaxConc
             ' controls.
             Case 24
+                m_RangeMinConc.Visible = True
+                m_RangeMaxConc.Visible = True
                 dRangeMin = PrepareStringForParsing(m_RangeMinConc.Value)
                 dRangeMax = PrepareStringForParsing(m_RangeMaxConc.Value)
                 m_SignalOutputCtrl.XAxisUnit = FunctionArguments(PARAM_CONDUCTIVITY_MIN).Unit

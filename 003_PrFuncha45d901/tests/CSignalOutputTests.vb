@@ -35,6 +35,9 @@ Public Class CSignalOutputTests
         Assert.Equal(CGDCCurrentOutput.ePolarity.NoReverse, chart.Polarity)
         Assert.True(ParameterVisible(dialog, "5"))
         Assert.False(ParameterVisible(dialog, "4"))
+        ' Only the volume flow range pair is on screen.
+        Assert.True(ParameterVisible(dialog, "9") And ParameterVisible(dialog, "10"))
+        Assert.False(ParameterVisible(dialog, "7") Or ParameterVisible(dialog, "8"))
         Assert.True(chart.Visible)
         Assert.False(FindControl(Of Panel)(dialog, "Panel1").Visible)
 

@@ -72,6 +72,7 @@ Public Class DeviceMethodTests
         End Using
         Assert.Equal("0000", args(0).Value)
         Assert.Equal(1, FindControl(Of CJaldetoProgressBar)(dialog, "CJaldetoProgressBar1").State)
+        Assert.True(FindControl(Of Control)(dialog, "Pwd_Password").Visible)
     End Sub
 
     <Fact>
@@ -92,7 +93,7 @@ Public Class DeviceMethodTests
     End Sub
 
     <Fact>
-    Public Sub ResetPBCounter_CancelOrNoDeviceWritesNothing()
+    Public Sub ResetPBCounter_CancelNoDeviceOrRefusedWriteGoesBack()
         Dim env As CAppEnvironment = MakeEnv("Cancel")
         env.Communication = New CSimulatedHARTDevice
         Dim cancelled As Control = CType(CMethods.ResetPBCounter(CounterArgs(), env), Control)
@@ -107,6 +108,19 @@ Public Class DeviceMethodTests
         Assert.Contains("[No connection] No connection to the device is established.", output)
         Assert.DoesNotContain("device: write", output)
         Assert.Equal(0, FindControl(Of CJaldetoProgressBar)(cancelled, "CJaldetoProgressBar1").State)
+
+        ' The device refuses a write without a communication item.
+        Dim refusedEnv As CAppEnvironment = MakeEnv("OK")
+        refusedEnv.Communication = New CSimulatedHARTDevice
+        Dim refused As Control = CType(CMethods.ResetPBCounter({New CFunctionArgument("1310", "Reset counter", "1")}, refusedEnv), Control)
+        Using refusedOutput As New ConsoleCapture
+            ClickNext(refused)
+            PumpUntil(Function() refusedOutput.Text.Contains("device: close connection"))
+
+            Assert.Contains("[Communication Error] Error reading/writing ", refusedOutput.Text)
+            Assert.Contains("device: close connection", refusedOutput.Text)
+        End Using
+        Assert.Equal(0, FindControl(Of CJaldetoProgressBar)(refused, "CJaldetoProgressBar1").State)
     End Sub
 
 End Class

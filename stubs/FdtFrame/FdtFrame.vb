@@ -62,14 +62,16 @@ Module FdtFrame
         Console.WriteLine("DTMs registered for HART: " & String.Join(", ", CRTRegisterServices.GetRegistered(CRTRegisterServices.RTCommProtocolId.commProtocolHART)))
     End Sub
 
-    ''' <summary>One argument a line: ID|Name|Value|Unit|DefaultValue|CommunicationItem; # starts a comment.</summary>
+    ''' <summary>One argument a line: ID|Name|Value|Unit|DefaultValue|CommunicationItem|ParameterFlags; # starts a comment.</summary>
     Function ReadArguments(ByVal a_file As String) As IFunctionArgument()
         Dim args As New List(Of IFunctionArgument)
         For Each line As String In File.ReadAllLines(a_file)
             If line.Trim() = "" OrElse line.TrimStart().StartsWith("#") Then Continue For
             Dim fields As List(Of String) = line.Split("|"c).ToList()
-            fields.AddRange(Enumerable.Repeat("", 6 - Math.Min(6, fields.Count)))
-            args.Add(New CFunctionArgument(fields(0), fields(1), fields(2), fields(3), fields(4), fields(5)))
+            fields.AddRange(Enumerable.Repeat("", 7 - Math.Min(7, fields.Count)))
+            Dim arg As New CFunctionArgument(fields(0), fields(1), fields(2), fields(3), fields(4), fields(5))
+            If fields(6) <> "" Then arg.ParameterFlags = [Enum].Parse(GetType(TParameterFlags), fields(6))
+            args.Add(arg)
         Next
         Return args.ToArray()
     End Function

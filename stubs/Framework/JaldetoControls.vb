@@ -5,9 +5,16 @@ Imports IKS.DTM.PrivateFunctions
 
 Namespace JALDETO.GUI.Controls
 
-    ''' <summary>A button whose text the translator sets from TranslatorKey.</summary>
+    ''' <summary>
+    ''' A button whose text the translator sets from TranslatorKey. Its padding lets Mono draw the
+    ''' text on a button only 21 px high, as the designers make it.
+    ''' </summary>
     Public Class CJaldetoButton
         Inherits Button
+
+        Public Sub New()
+            Padding = New Padding(0, -1, 0, -1)
+        End Sub
 
         Public Property TranslatorKey() As String = ""
 
