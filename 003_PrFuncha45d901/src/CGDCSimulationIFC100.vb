@@ -243,6 +243,17 @@ Partial Public Class CGDCSimulationIFC100
             For i = 0 To Me.m_SimulationCtrls.Length - 1
                 ' Collection indices start at 1, hence i + 1 for control i.
                 Me.m_SimulationCtrls(i).ArgsId = CType(CType(Temp_SV_Parameter(i + 1), ParamType).ArgsID, Integer)
+                ' The entry at this position may be another one, so its caption key and control
+                ' type are taken again as CreateSimulationValueControls takes them.
+                Me.m_SimulationCtrls(i).UserDefinedCaption = CType(Temp_SV_Parameter(i + 1), ParamType).UserDefinedCaption
+                Select Case FunctionArguments(CType(Temp_SV_Parameter(i + 1), ParamType).ArgsID + 1).Value
+                    Case "VALUE"
+                        Me.m_SimulationCtrls(i).ParamCtr.ControlType = JALDETO.GUI.Controls.CParameterControl.e_ParamType.VALUE_CONTROL
+                    Case "COMBOBOX"
+                        Me.m_SimulationCtrls(i).ParamCtr.ControlType = JALDETO.GUI.Controls.CParameterControl.e_ParamType.COMBOBOX_CONTROL
+                    Case "STRING"
+                        Me.m_SimulationCtrls(i).ParamCtr.ControlType = JALDETO.GUI.Controls.CParameterControl.e_ParamType.STRING_CONTROL
+                End Select
                 Me.m_SimulationCtrls(i).ParamCtr.Edit = Me.FunctionArguments(CType(Temp_SV_Parameter(i + 1), ParamType).ArgsID + 2).Value
                 Me.m_SimulationCtrls(i).ParamCtr.Conversion = Me.FunctionArguments(CType(Temp_SV_Parameter(i + 1), ParamType).ArgsID + 3).DoubleValue()
                 Me.m_SimulationCtrls(i).SimCmd = CType(Temp_SV_Parameter(i + 1), ParamType).SimCmd
@@ -575,7 +586,7 @@ Partial Public Class CGDCSimulationIFC100
         Try
             For i = LBound(a_args) To UBound(a_args)
 
-                If IsNumeric(a_args(i).ID) Then
+                If IsNumeric(a_args(i).ID) Or a_args(i).ID.IndexOf(";") > 0 Then
 
                     If a_args(i).ID.IndexOf(";") > 0 Then
                         splitstring = a_args(i).ID.Split(CType(";", Char))
@@ -611,8 +622,15 @@ Partial Public Class CGDCSimulationIFC100
             Me.ICommunication.abortAllAsync()
             Me.ICommunication.closeConnection()
         End If
-        ' The connection is already closed when this message appears. The controls keep their
-        ' running state.
+        ' No write completion follows a failed write, so the simulation ends here: the controls
+        ' are restored, and the connection is already closed, when this message appears.
+        m_simulation_running = False
+        m_SimValue.SimulationButton.TranslatorKey = "BtnStart"
+        m_SimValue.ParamCtr.Enabled = True
+        SetLanguage(AppEnvironment.Language)
+        For Each TempSimCtrl As CSimulationParamControl In Me.m_SimulationCtrls
+            TempSimCtrl.Enabled = True
+        Next
         AppEnvironment.ShowMessage("Error reading/writing " + a_args.Item _
                                 + vbNewLine + "Response Code: " + a_args.ResponseCode(0).ToString _
                                 + vbNewLine + "Error Message: " + a_args.ResponseCodeText _

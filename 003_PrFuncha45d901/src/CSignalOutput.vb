@@ -226,6 +226,9 @@ Public Class CSignalOutput
                 lbl_Special_Function.Visible = True
         End Select
 
+        ' The 0 % tooltip names the minimum that the chart shows: the HART one where it is set below.
+        m_SignalOutputCtrl.ToolTipTextCurrent0Percent = FunctionArguments(PARAM_CURRENT_MIN_NON_HART).Name
+
         ' Option 1 always uses the non-HART minimum. Options 0 and 2 use the HART minimum only
         ' when HART is enabled and the communication selector equals the option's own value (1 for
         ' option 0, 2 for option 2). Any other option value leaves the minimum currents and the
@@ -239,6 +242,7 @@ Public Class CSignalOutput
                     ' 0.004 becomes 4. The limitation, LFC and hysteresis values below are passed
                     ' unscaled.
                     m_SignalOutputCtrl.Current0Percent = FunctionArguments(PARAM_CURRENT_MIN_HART).DoubleValue * 1000
+                    m_SignalOutputCtrl.ToolTipTextCurrent0Percent = FunctionArguments(PARAM_CURRENT_MIN_HART).Name
                     m_SignalOutputCtrl.CurrentMin = FunctionArguments(PARAM_EXT_CURRENT_RANGE_MIN_HART).DoubleValue * 1000
                 Else
                     m_CurrentMinHART.Visible = False
@@ -256,6 +260,7 @@ Public Class CSignalOutput
                     m_CurrentMinHART.Visible = True
                     m_CurrentMinNonHART.Visible = False
                     m_SignalOutputCtrl.Current0Percent = FunctionArguments(PARAM_CURRENT_MIN_HART).DoubleValue * 1000
+                    m_SignalOutputCtrl.ToolTipTextCurrent0Percent = FunctionArguments(PARAM_CURRENT_MIN_HART).Name
                     m_SignalOutputCtrl.CurrentMin = FunctionArguments(PARAM_EXT_CURRENT_RANGE_MIN_HART).DoubleValue * 1000
                 Else
                     m_CurrentMinHART.Visible = False
@@ -271,7 +276,6 @@ Public Class CSignalOutput
         m_SignalOutputCtrl.CurrentMax = FunctionArguments(PARAM_EXT_CURRENT_RANGE_MAX).DoubleValue * 1000
         ' The tooltips show the argument names rather than their values.
         m_SignalOutputCtrl.ToolTipTextErrorCurrent = FunctionArguments(PARAM_ERROR_CURRENT).Name
-        m_SignalOutputCtrl.ToolTipTextCurrent0Percent = FunctionArguments(PARAM_CURRENT_MIN_NON_HART).Name
         m_SignalOutputCtrl.ToolTipTextCurrent100Percent = FunctionArguments(PARAM_CURRENT_MAX).Name
         m_SignalOutputCtrl.ErrorCurrent = FunctionArguments(PARAM_ERROR_CURRENT).DoubleValue * 1000
 

@@ -55,7 +55,8 @@ Public Class CUtils
         'point as decimal separator
 
         a_str = a_str.Replace(".", sDecimalSeparator)
-        If IsNumeric(a_str) Then
+        ' Float takes no group separator, so a comma reaches the comma branch below.
+        If Double.TryParse(a_str, NumberStyles.Float, CultureInfo.CurrentCulture, Nothing) Then
             'current culture and point as decimal separator
         ElseIf IsNumeric(a_str.Replace(",", sDecimalSeparator)) Then
             'comma as decimal separator
