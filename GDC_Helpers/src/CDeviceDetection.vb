@@ -244,7 +244,7 @@ Public Class CDeviceDetection
                 Do While FIndex < StopIndex
                     SubFeature = FIndex
                     FIndex += 1
-                    SubSelect = Me.FunctionArguments(FIndex).Value.Split(Chr(&H3B))
+                    SubSelect = Me.FunctionArguments(FIndex).Value.Split(";"c)
                     FIndex += 1
                     ' A block is the target argument, then a header "N;c1;...;cN", then for each
                     ' preset one number argument followed by ci condition arguments. Its size is 2
@@ -276,7 +276,7 @@ Public Class CDeviceDetection
 
                         For y = 0 To SelectedFeatures.Count - 1
                             CurrentFeatureValue = CStr(SelectedFeatures.Item(y))
-                            FeatureValues = CurrentFeatureValue.Split(Chr(&H3B))
+                            FeatureValues = CurrentFeatureValue.Split(";"c)
                             br = False
                             For z = 0 To FeatureValues(1).Length - 1
                                 ' A condition "p;chars" holds when DetectStr character p - 1 +
@@ -336,12 +336,12 @@ Public Class CDeviceDetection
                 ' leaves argument 2 unchanged and the code marked valid.
                 If (Me.FunctionArguments(DETECT_STR_INDEX).Value.Length = V_NO_LENGTH) Then
 
-                    If (Me.FunctionArguments(DETECT_STR_INDEX).Value.Chars(6) = Chr(Asc("1"))) Then
+                    If (Me.FunctionArguments(DETECT_STR_INDEX).Value.Chars(V_NO_FEATURE_2) = "1"c) Then
 
                         ' The 7th and 8th characters pick character 5 of argument 2. Combinations
                         ' listed under the other digit mark the number invalid; unlisted ones
                         ' leave it unchanged.
-                        Select Case Me.FunctionArguments(DETECT_STR_INDEX).Value.Chars(7)
+                        Select Case Me.FunctionArguments(DETECT_STR_INDEX).Value.Chars(V_NO_FEATURE_3)
                             Case "0"c, "A"c
                                 ' Each Remove/Insert pair replaces a single character of argument
                                 ' 2. Argument 2 must be at least 10 characters long for positions
@@ -351,18 +351,18 @@ Public Class CDeviceDetection
                             Case "1"c, "2"c, "3"c, "5"c, "C"c, "D"c, "E"c, "F"c, "G"c, "H"c, "K"c
                                 m_NumberValid = False
                         End Select
-                    ElseIf (Me.FunctionArguments(DETECT_STR_INDEX).Value.Chars(6) = Chr(Asc("4"))) Then
+                    ElseIf (Me.FunctionArguments(DETECT_STR_INDEX).Value.Chars(V_NO_FEATURE_2) = "4"c) Then
 
-                        Select Case Me.FunctionArguments(DETECT_STR_INDEX).Value.Chars(7)
+                        Select Case Me.FunctionArguments(DETECT_STR_INDEX).Value.Chars(V_NO_FEATURE_3)
                             Case "1"c, "2"c, "3"c, "5"c, "C"c, "D"c, "E"c, "F"c, "G"c, "H"c, "K"c
                                 Me.FunctionArguments(2).Value = Me.FunctionArguments(2).Value.Remove(5, 1)
                                 Me.FunctionArguments(2).Value = Me.FunctionArguments(2).Value.Insert(5, "G")
                             Case "0"c, "A"c
                                 m_NumberValid = False
                         End Select
-                    ElseIf (Me.FunctionArguments(DETECT_STR_INDEX).Value.Chars(6) = Chr(Asc("A"))) Then
+                    ElseIf (Me.FunctionArguments(DETECT_STR_INDEX).Value.Chars(V_NO_FEATURE_2) = "A"c) Then
 
-                        Select Case Me.FunctionArguments(DETECT_STR_INDEX).Value.Chars(7)
+                        Select Case Me.FunctionArguments(DETECT_STR_INDEX).Value.Chars(V_NO_FEATURE_3)
                             Case "0"c, "A"c
                                 Me.FunctionArguments(2).Value = Me.FunctionArguments(2).Value.Remove(5, 1)
                                 Me.FunctionArguments(2).Value = Me.FunctionArguments(2).Value.Insert(5, "4")
@@ -374,7 +374,7 @@ Public Class CDeviceDetection
 
                     ' The 10th character picks character 6 of argument 2; unlisted characters
                     ' leave it unchanged.
-                    Select Case Me.FunctionArguments(DETECT_STR_INDEX).Value.Chars(9)
+                    Select Case Me.FunctionArguments(DETECT_STR_INDEX).Value.Chars(V_NO_FEATURE_5)
                         Case "5"c, "6"c, "7"c, "8"c, "H"c, "K"c, "L"c, "M"c
                             Me.FunctionArguments(2).Value = Me.FunctionArguments(2).Value.Remove(6, 1)
                             Me.FunctionArguments(2).Value = Me.FunctionArguments(2).Value.Insert(6, "1")
@@ -403,11 +403,11 @@ Public Class CDeviceDetection
                     'automatically set the extended Features
                     Me.FunctionArguments(2).Value = Me.FunctionArguments(2).Value.Remove(7, 1)
                     ' Characters 7 to 9 of argument 2 copy entry indices 14, 15 and 16.
-                    Me.FunctionArguments(2).Value = Me.FunctionArguments(2).Value.Insert(7, Me.FunctionArguments(3).Value.Chars(V_NO_FEATURE_10))
+                    Me.FunctionArguments(2).Value = Me.FunctionArguments(2).Value.Insert(7, Me.FunctionArguments(DETECT_STR_INDEX).Value.Chars(V_NO_FEATURE_10))
                     Me.FunctionArguments(2).Value = Me.FunctionArguments(2).Value.Remove(8, 1)
-                    Me.FunctionArguments(2).Value = Me.FunctionArguments(2).Value.Insert(8, Me.FunctionArguments(3).Value.Chars(V_NO_FEATURE_11))
+                    Me.FunctionArguments(2).Value = Me.FunctionArguments(2).Value.Insert(8, Me.FunctionArguments(DETECT_STR_INDEX).Value.Chars(V_NO_FEATURE_11))
                     Me.FunctionArguments(2).Value = Me.FunctionArguments(2).Value.Remove(9, 1)
-                    Me.FunctionArguments(2).Value = Me.FunctionArguments(2).Value.Insert(9, Me.FunctionArguments(3).Value.Chars(V_NO_FEATURE_12))
+                    Me.FunctionArguments(2).Value = Me.FunctionArguments(2).Value.Insert(9, Me.FunctionArguments(DETECT_STR_INDEX).Value.Chars(V_NO_FEATURE_12))
                 End If
         End Select
 
