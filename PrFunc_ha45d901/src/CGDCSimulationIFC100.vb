@@ -73,8 +73,7 @@ Partial Public Class CGDCSimulationIFC100
     ''' <summary>
     ''' The argument list holds a simulation value's settings right after its own argument: +1 is
     ''' the control type text, +2 the edit setting, +3 the conversion factor and +4 the continuous
-    ''' flag. The code below uses these offsets as literals, so the argument layout must keep this
-    ''' order.
+    ''' flag.
     ''' </summary>
     Private Const SV_CLASS_OFFSET As Integer = 1
     Private Const SV_EDIT_OFFSET As Integer = 2
@@ -191,7 +190,7 @@ Partial Public Class CGDCSimulationIFC100
                 If Not m_SimulationCtrls(j).UserDefinedCaption Is Nothing Then
                     ' Applied after ParamCtr.SetLanguage, so the user-defined caption replaces
                     ' whatever caption that call set.
-                    m_SimulationCtrls(j).ParamCtr.Caption = Translator.GetEntry(CType(m_SimulationCtrls(j).UserDefinedCaption, String))
+                    m_SimulationCtrls(j).ParamCtr.Caption = Translator.GetEntry(m_SimulationCtrls(j).UserDefinedCaption)
                 End If
             Next
         End If
@@ -203,11 +202,11 @@ Partial Public Class CGDCSimulationIFC100
         'IMPORTANTE!!
         '_____________
         'As a matter of fact, we only update data in the FuncionArguments. The DtInst is updated somewhere else.
-        Dim Value As PrFunc_ha45d901.GUI.Controls.CSimulationParamControl
+        Dim SimCtrl As PrFunc_ha45d901.GUI.Controls.CSimulationParamControl
         ' Each control's value is copied into its argument before the base class transfers the
         ' arguments. Done after the MyBase call, the old values would be transferred.
-        For Each Value In m_SimulationCtrls
-            FunctionArguments(Value.ArgsId).Value = Value.ParamCtr.Value
+        For Each SimCtrl In m_SimulationCtrls
+            FunctionArguments(SimCtrl.ArgsId).Value = SimCtrl.ParamCtr.Value
         Next
         'Call baseclass to transfer data
         MyBase.UpdateDataFromExternalControl(a_parameters, a_env)
@@ -221,7 +220,7 @@ Partial Public Class CGDCSimulationIFC100
         MyBase.UpdateDataToExternalControl(a_parameters, a_env)
 
         Dim Temp_SV_Parameter As Collection
-        Dim Value As CSimulationParamControl
+        Dim SimCtrl As CSimulationParamControl
         Dim i As Integer
 
         Temp_SV_Parameter = SimValues(a_parameters, a_env)
@@ -229,9 +228,9 @@ Partial Public Class CGDCSimulationIFC100
         ' When the number of entries differs, all controls are disposed and rebuilt. With the same
         ' count, the existing controls are rebound by position to the new entries.
         If Me.m_SimulationCtrls.Length <> Temp_SV_Parameter.Count Then
-            For Each Value In m_SimulationCtrls
-                ParamPanel.Controls.Remove(Value)
-                Value.Dispose()
+            For Each SimCtrl In m_SimulationCtrls
+                ParamPanel.Controls.Remove(SimCtrl)
+                SimCtrl.Dispose()
             Next
             ' ReDim to -1 leaves a zero-length array rather than Nothing. Loops over
             ' m_SimulationCtrls then see Length 0, and CreateSimulationValueControls grows the
@@ -242,11 +241,11 @@ Partial Public Class CGDCSimulationIFC100
         Else
             For i = 0 To Me.m_SimulationCtrls.Length - 1
                 ' Collection indices start at 1, hence i + 1 for control i.
-                Me.m_SimulationCtrls(i).ArgsId = CType(CType(Temp_SV_Parameter(i + 1), ParamType).ArgsID, Integer)
+                Me.m_SimulationCtrls(i).ArgsId = CType(Temp_SV_Parameter(i + 1), ParamType).ArgsID
                 ' The entry at this position may be another one, so its caption key and control
                 ' type are taken again as CreateSimulationValueControls takes them.
                 Me.m_SimulationCtrls(i).UserDefinedCaption = CType(Temp_SV_Parameter(i + 1), ParamType).UserDefinedCaption
-                Select Case FunctionArguments(CType(Temp_SV_Parameter(i + 1), ParamType).ArgsID + 1).Value
+                Select Case FunctionArguments(CType(Temp_SV_Parameter(i + 1), ParamType).ArgsID + SV_CLASS_OFFSET).Value
                     Case "VALUE"
                         Me.m_SimulationCtrls(i).ParamCtr.ControlType = JALDETO.GUI.Controls.CParameterControl.e_ParamType.VALUE_CONTROL
                     Case "COMBOBOX"
@@ -254,11 +253,10 @@ Partial Public Class CGDCSimulationIFC100
                     Case "STRING"
                         Me.m_SimulationCtrls(i).ParamCtr.ControlType = JALDETO.GUI.Controls.CParameterControl.e_ParamType.STRING_CONTROL
                 End Select
-                Me.m_SimulationCtrls(i).ParamCtr.Edit = Me.FunctionArguments(CType(Temp_SV_Parameter(i + 1), ParamType).ArgsID + 2).Value
-                Me.m_SimulationCtrls(i).ParamCtr.Conversion = Me.FunctionArguments(CType(Temp_SV_Parameter(i + 1), ParamType).ArgsID + 3).DoubleValue()
+                Me.m_SimulationCtrls(i).ParamCtr.Edit = Me.FunctionArguments(CType(Temp_SV_Parameter(i + 1), ParamType).ArgsID + SV_EDIT_OFFSET).Value
+                Me.m_SimulationCtrls(i).ParamCtr.Conversion = Me.FunctionArguments(CType(Temp_SV_Parameter(i + 1), ParamType).ArgsID + SV_CONV_FACTOR_OFFSET).DoubleValue()
                 Me.m_SimulationCtrls(i).SimCmd = CType(Temp_SV_Parameter(i + 1), ParamType).SimCmd
                 Me.m_SimulationCtrls(i).Continuously = CType(Temp_SV_Parameter(i + 1), ParamType).continuously
-                Me.m_SimulationCtrls(i).SimCmd = CType(Temp_SV_Parameter(i + 1), ParamType).SimCmd
                 Me.m_SimulationCtrls(i).ParamCtr.FuncArg = Me.FunctionArguments(CType(Temp_SV_Parameter(i + 1), ParamType).ArgsID)
                 Me.m_SimulationCtrls(i).Visible = True
             Next
@@ -321,7 +319,7 @@ Partial Public Class CGDCSimulationIFC100
         SimFlow.ParamID = 700121120
         SimFlow.ArgsID = Parameter_ID(a_args, a_env, SimFlow.ParamID)
         SimFlow.SimCmd = Me.FunctionArguments(Flow.ArgsID)
-        SimFlow.continuously = Me.FunctionArguments(SimFlow.ArgsID + 4).Value
+        SimFlow.continuously = Me.FunctionArguments(SimFlow.ArgsID + SV_SIM_MODE_OFFSET).Value
         Temp_SV_Param.Add(SimFlow)
 
         Dim Volume_Flow As ParamType
@@ -332,7 +330,7 @@ Partial Public Class CGDCSimulationIFC100
         SimVolume_Flow.ParamID = 701333536
         SimVolume_Flow.ArgsID = Parameter_ID(a_args, a_env, SimVolume_Flow.ParamID)
         SimVolume_Flow.SimCmd = Me.FunctionArguments(Volume_Flow.ArgsID)
-        SimVolume_Flow.continuously = Me.FunctionArguments(SimVolume_Flow.ArgsID + 4).Value
+        SimVolume_Flow.continuously = Me.FunctionArguments(SimVolume_Flow.ArgsID + SV_SIM_MODE_OFFSET).Value
         Temp_SV_Param.Add(SimVolume_Flow)
 
         ' The active value entry appears only when the argument at Active_Button reads exactly 1.
@@ -345,7 +343,7 @@ Partial Public Class CGDCSimulationIFC100
             SimActive_Value.ParamID = 700088352
             SimActive_Value.ArgsID = Parameter_ID(a_args, a_env, SimActive_Value.ParamID)
             SimActive_Value.SimCmd = Me.FunctionArguments(Active_Value.ArgsID)
-            SimActive_Value.continuously = Me.FunctionArguments(SimActive_Value.ArgsID + 4).Value
+            SimActive_Value.continuously = Me.FunctionArguments(SimActive_Value.ArgsID + SV_SIM_MODE_OFFSET).Value
             Temp_SV_Param.Add(SimActive_Value)
         End If
 
@@ -361,7 +359,7 @@ Partial Public Class CGDCSimulationIFC100
                 SimCurrent_A.ParamID = 700579872
                 SimCurrent_A.ArgsID = Parameter_ID(a_args, a_env, SimCurrent_A.ParamID)
                 SimCurrent_A.SimCmd = Me.FunctionArguments(Current_A.ArgsID)
-                SimCurrent_A.continuously = Me.FunctionArguments(SimCurrent_A.ArgsID + 4).Value
+                SimCurrent_A.continuously = Me.FunctionArguments(SimCurrent_A.ArgsID + SV_SIM_MODE_OFFSET).Value
                 Temp_SV_Param.Add(SimCurrent_A)
             Case StatusOutput
                 ' With Port A as status output, the status entry depends on Port C's mode.
@@ -385,7 +383,7 @@ Partial Public Class CGDCSimulationIFC100
                     Case 11
                         Select Case (Me.FunctionArguments(SimMode_Out_B.ArgsID).IntValue)
                             Case Off
-                            Case 2, 3, 4
+                            Case FrequencyOutput, PulseOutput, StatusOutput
                                 Init_Status_Out_C(a_args, a_env, Temp_SV_Param)
                         End Select
                 End Select
@@ -399,7 +397,7 @@ Partial Public Class CGDCSimulationIFC100
                 SimLimit_Switch.ParamID = 701562912
                 SimLimit_Switch.ArgsID = Parameter_ID(a_args, a_env, SimLimit_Switch.ParamID)
                 SimLimit_Switch.SimCmd = Me.FunctionArguments(Limit_Value.ArgsID)
-                SimLimit_Switch.continuously = Me.FunctionArguments(SimLimit_Switch.ArgsID + 4).Value
+                SimLimit_Switch.continuously = Me.FunctionArguments(SimLimit_Switch.ArgsID + SV_SIM_MODE_OFFSET).Value
                 Temp_SV_Param.Add(SimLimit_Switch)
         End Select
 
@@ -414,7 +412,7 @@ Partial Public Class CGDCSimulationIFC100
                 SimFrequency_A.ParamID = 700416032
                 SimFrequency_A.ArgsID = Parameter_ID(a_args, a_env, SimFrequency_A.ParamID)
                 SimFrequency_A.SimCmd = Me.FunctionArguments(Frequency_A.ArgsID)
-                SimFrequency_A.continuously = Me.FunctionArguments(SimFrequency_A.ArgsID + 4).Value
+                SimFrequency_A.continuously = Me.FunctionArguments(SimFrequency_A.ArgsID + SV_SIM_MODE_OFFSET).Value
                 Temp_SV_Param.Add(SimFrequency_A)
 
             Case PulseOutput
@@ -430,7 +428,7 @@ Partial Public Class CGDCSimulationIFC100
                 SimPulse_A.ParamID = 701235232
                 SimPulse_A.ArgsID = Parameter_ID(a_args, a_env, SimPulse_A.ParamID)
                 SimPulse_A.SimCmd = Me.FunctionArguments(Pulse_A.ArgsID)
-                SimPulse_A.continuously = Me.FunctionArguments(SimPulse_A.ArgsID + 4).Value
+                SimPulse_A.continuously = Me.FunctionArguments(SimPulse_A.ArgsID + SV_SIM_MODE_OFFSET).Value
                 Temp_SV_Param.Add(SimPulse_A)
 
             Case StatusOutput
@@ -473,7 +471,7 @@ Partial Public Class CGDCSimulationIFC100
                 ' entry, so this translator key is what tells the two captions apart.
                 SimLimit_Switch.UserDefinedCaption = "62085_68"
                 SimLimit_Switch.SimCmd = Me.FunctionArguments(Limit_Value.ArgsID)
-                SimLimit_Switch.continuously = Me.FunctionArguments(SimLimit_Switch.ArgsID + 4).Value
+                SimLimit_Switch.continuously = Me.FunctionArguments(SimLimit_Switch.ArgsID + SV_SIM_MODE_OFFSET).Value
                 Temp_SV_Param.Add(SimLimit_Switch)
         End Select
 
@@ -505,12 +503,12 @@ Partial Public Class CGDCSimulationIFC100
 
             If (CType(SV_Parameter(i), ParamType).UserDefinedCaption IsNot Nothing) Then
                 m_SimulationCtrls(iSimValueIndex).UserDefinedCaption = CType(SV_Parameter(i), ParamType).UserDefinedCaption
-                m_SimulationCtrls(iSimValueIndex).ParamCtr.Caption = Translator.GetEntry(CType(m_SimulationCtrls(iSimValueIndex).UserDefinedCaption, String))
+                m_SimulationCtrls(iSimValueIndex).ParamCtr.Caption = Translator.GetEntry(m_SimulationCtrls(iSimValueIndex).UserDefinedCaption)
             End If
 
             m_SimulationCtrls(iSimValueIndex).ParamCtr.AppEnv = AppEnvironment
             ' Any text other than the three listed leaves ControlType untouched here.
-            Select Case FunctionArguments(CType(SV_Parameter(i), ParamType).ArgsID + 1).Value
+            Select Case FunctionArguments(CType(SV_Parameter(i), ParamType).ArgsID + SV_CLASS_OFFSET).Value
                 Case "VALUE"
                     m_SimulationCtrls(iSimValueIndex).ParamCtr.ControlType = JALDETO.GUI.Controls.CParameterControl.e_ParamType.VALUE_CONTROL
                 Case "COMBOBOX"
@@ -520,8 +518,8 @@ Partial Public Class CGDCSimulationIFC100
             End Select
 
             m_SimulationCtrls(iSimValueIndex).ArgsId = CType(SV_Parameter(i), ParamType).ArgsID
-            m_SimulationCtrls(iSimValueIndex).ParamCtr.Edit = Me.FunctionArguments(CType(SV_Parameter(i), ParamType).ArgsID + 2).Value
-            m_SimulationCtrls(iSimValueIndex).ParamCtr.Conversion = Me.FunctionArguments(CType(SV_Parameter(i), ParamType).ArgsID + 3).DoubleValue()
+            m_SimulationCtrls(iSimValueIndex).ParamCtr.Edit = Me.FunctionArguments(CType(SV_Parameter(i), ParamType).ArgsID + SV_EDIT_OFFSET).Value
+            m_SimulationCtrls(iSimValueIndex).ParamCtr.Conversion = Me.FunctionArguments(CType(SV_Parameter(i), ParamType).ArgsID + SV_CONV_FACTOR_OFFSET).DoubleValue()
             m_SimulationCtrls(iSimValueIndex).SimCmd = CType(SV_Parameter(i), ParamType).SimCmd
             m_SimulationCtrls(iSimValueIndex).Continuously = CType(SV_Parameter(i), ParamType).continuously
             m_SimulationCtrls(iSimValueIndex).ParamCtr.FuncArg = Me.FunctionArguments(CType(SV_Parameter(i), ParamType).ArgsID)
@@ -548,7 +546,7 @@ Partial Public Class CGDCSimulationIFC100
         SimStatus_out_C.ParamID = 700481568
         SimStatus_out_C.ArgsID = Parameter_ID(a_args, a_env, SimStatus_out_C.ParamID)
         SimStatus_out_C.SimCmd = Me.FunctionArguments(Status_Value.ArgsID)
-        SimStatus_out_C.continuously = Me.FunctionArguments(SimStatus_out_C.ArgsID + 4).Value
+        SimStatus_out_C.continuously = Me.FunctionArguments(SimStatus_out_C.ArgsID + SV_SIM_MODE_OFFSET).Value
 
         SV_Parameter.Add(SimStatus_out_C)
 
@@ -566,7 +564,7 @@ Partial Public Class CGDCSimulationIFC100
         ' translator key keeps the captions distinct.
         SimStatus_out_D.UserDefinedCaption = "62086_68"
         SimStatus_out_D.SimCmd = Me.FunctionArguments(Status_Value.ArgsID)
-        SimStatus_out_D.continuously = Me.FunctionArguments(SimStatus_out_D.ArgsID + 4).Value
+        SimStatus_out_D.continuously = Me.FunctionArguments(SimStatus_out_D.ArgsID + SV_SIM_MODE_OFFSET).Value
 
         SV_Parameter.Add(SimStatus_out_D)
 
@@ -589,7 +587,7 @@ Partial Public Class CGDCSimulationIFC100
                 If IsNumeric(a_args(i).ID) Or a_args(i).ID.IndexOf(";") > 0 Then
 
                     If a_args(i).ID.IndexOf(";") > 0 Then
-                        splitstring = a_args(i).ID.Split(CType(";", Char))
+                        splitstring = a_args(i).ID.Split(";"c)
                         ' An ID with fewer than three fields throws here and ends up in the
                         ' handler below.
                         If (CInt(splitstring(2)) <> ParamID) Then
@@ -607,9 +605,9 @@ Partial Public Class CGDCSimulationIFC100
 
             Next
 
-        Catch SingleException As Exception
+        Catch ex As Exception
 
-            Dim errString As String = ("An Exception occured in Function PrFunc_ha45d901.GDCCSimulation" & vbCrLf & "Source:  " & SingleException.Source & vbCrLf & "Message: " & SingleException.Message)
+            Dim errString As String = ("An Exception occured in Function PrFunc_ha45d901.GDCCSimulation" & vbCrLf & "Source:  " & ex.Source & vbCrLf & "Message: " & ex.Message)
             a_env.ShowMessage(errString, "An Exception occured in Function PrFunc_ha45d901.GDCCSimulation", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error, Windows.Forms.MessageBoxDefaultButton.Button1)
 
         End Try
@@ -687,10 +685,8 @@ Partial Public Class CGDCSimulationIFC100
             If m_simulation_running = False Then
                 ' An invalid value is never written. The user gets a message instead.
                 If sender.ParamCtr.DataState <> JALDETO.GUI.Controls.CParameterControl.e_DataState.INVALID Then
-                    Dim ansWer As String
-                    ansWer = AppEnvironment.ShowMessage(Translator.GetEntry("msg_Sim_will_impact_output"), Translator.GetEntry("Simulation"), Windows.Forms.MessageBoxButtons.OKCancel, Windows.Forms.MessageBoxIcon.Question, Windows.Forms.MessageBoxDefaultButton.Button1)
                     ' Cancel leaves all controls and the connection unchanged.
-                    If (ansWer = Windows.Forms.DialogResult.OK) Then
+                    If AppEnvironment.ShowMessage(Translator.GetEntry("msg_Sim_will_impact_output"), Translator.GetEntry("Simulation"), Windows.Forms.MessageBoxButtons.OKCancel, Windows.Forms.MessageBoxIcon.Question, Windows.Forms.MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.OK Then
                         sender.SimulationButton.TranslatorKey = "BtnStop"
                         sender.ParamCtr.Enabled = False
                         ' Re-runs translation after the key change so the button shows Stop.
