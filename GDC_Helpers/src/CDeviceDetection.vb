@@ -96,7 +96,7 @@ Public Class CDeviceDetection
         m_StartIndex = DETECT_STR_INDEX + 1
         m_StopIndex = a_args.GetUpperBound(0)
 
-        Me.Translator.AddDictionaryFile("GDC_Helpers")
+        Me.Translator.AddDictionaryFile(CLibTypes.PRIVATE_GDC_HELPERS_DICTIONARY_FILE_NAME)
         Me.Translator.RegisterCtrl(Conv_Number)
         Me.Translator.RunTranslation(Me.AppEnvironment.Language)
 

@@ -154,8 +154,8 @@ Partial Public Class CGDCSimulationIFC100
         '</UNTOUCHABLE>
         'From where we initialize the translator and therefore enable translation of
         'string for UI and method we derive.
-        Translator().AddDictionaryFile("PrFunc_ha45d901")
-        Translator().AddDictionaryFile("DTMDataModel")  'this is required for CGDCUserDefinedCaption
+        Translator().AddDictionaryFile(CLibTypes.PRIVATE_DICTIONARY_FILE_NAME)
+        Translator().AddDictionaryFile(CLibTypes.DATA_MODEL_DICTIONARY_FILE_NAME)  'this is required for CGDCUserDefinedCaption
         ' Both dictionaries are loaded before RunTranslation so their entries take part in it.
         Translator().RunTranslation(AppEnvironment.Language)
 

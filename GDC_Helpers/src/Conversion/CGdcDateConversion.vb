@@ -104,7 +104,7 @@ Public Class CGdcDateConversion
     ''' <remarks></remarks>
     Public Shared Function CheckGDCDateRange(ByVal a_args() As IFunctionArgument, ByVal a_env As IAppEnvironment) As Boolean
         Try
-            Dim tfm As New CJaldetoPrivateGUITranslator(a_env, "GDC_Helpers", True)
+            Dim tfm As New CJaldetoPrivateGUITranslator(a_env, CLibTypes.PRIVATE_GDC_HELPERS_DICTIONARY_FILE_NAME, True)
             tfm.RunTranslation(a_env.Language)
 
             Dim sYear As String = CInt("&H" + a_args(0).Value.Substring(2, 2) + a_args(0).Value.Substring(0, 2)).ToString()
