@@ -216,10 +216,9 @@ Public Class CSignalOutput
         Dim dRangeMax As Double
         ' This overrides the designer position each time the screen updates.
         lbl_Special_Function.Location = New Point(340, 385)
-        Dim load_special_function As Integer = FunctionArguments(PARAM_SPECIAL_FUNCTION).IntValue
 
         ' Any nonzero value shows the warning that the special function is not shown in the chart.
-        Select Case load_special_function
+        Select Case FunctionArguments(PARAM_SPECIAL_FUNCTION).IntValue
             Case 0
                 lbl_Special_Function.Visible = False
             Case Else
