@@ -235,7 +235,7 @@ Public Class CDeviceDetection
         Dim SelectedFeatures As New ArrayList
         Dim AllFeaturesMatched As Boolean = False
         Dim CurrentFeatureValue As String
-        Dim br As Boolean
+        Dim FeatureMatched As Boolean
         Dim FeatureValues() As String
 
         If Not (Me.FunctionArguments Is Nothing) Then
@@ -277,17 +277,17 @@ Public Class CDeviceDetection
                         For y = 0 To SelectedFeatures.Count - 1
                             CurrentFeatureValue = CStr(SelectedFeatures.Item(y))
                             FeatureValues = CurrentFeatureValue.Split(";"c)
-                            br = False
+                            FeatureMatched = False
                             For z = 0 To FeatureValues(1).Length - 1
                                 ' A condition "p;chars" holds when DetectStr character p - 1 +
                                 ' FEATURE_OFFSET is any one of chars. "3;AB" tests index 7 for A
                                 ' or B.
                                 If (DetectStr.Chars(CInt(FeatureValues(0)) - 1 + FEATURE_OFFSET) = FeatureValues(1).Chars(z)) = True Then
-                                    br = True
+                                    FeatureMatched = True
                                     Exit For
                                 End If
                             Next z
-                            AllFeaturesMatched = AllFeaturesMatched And br
+                            AllFeaturesMatched = AllFeaturesMatched And FeatureMatched
                         Next y
                         If AllFeaturesMatched Then
                             'Hardwarepreset gefunden

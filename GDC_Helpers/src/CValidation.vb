@@ -10,12 +10,12 @@ Public Class CValidation
         ' Only a device type equal to the parameter's default passes. Both values go through CInt
         ' outside any Try, so non-numeric content raises an exception to the caller.
         If CInt(a_args(0).DefaultValue) <> CInt(a_args(0).Value) Then
-            Dim tfm As New CJaldetoPrivateGUITranslator(a_env)
+            Dim translator As New CJaldetoPrivateGUITranslator(a_env)
 
-            tfm.AddDictionaryFile(CLibTypes.PRIVATE_GDC_HELPERS_DICTIONARY_FILE_NAME)
-            tfm.RunTranslation(a_env.Language)
+            translator.AddDictionaryFile(CLibTypes.PRIVATE_GDC_HELPERS_DICTIONARY_FILE_NAME)
+            translator.RunTranslation(a_env.Language)
 
-            a_env.ShowMessage(tfm.GetEntry("msg_InvalidDeviceType"), tfm.GetEntry("cap_InvalidDeviceType"), MessageBoxButtons.OK, MessageBoxIcon.Hand, MessageBoxDefaultButton.Button1)
+            a_env.ShowMessage(translator.GetEntry("msg_InvalidDeviceType"), translator.GetEntry("cap_InvalidDeviceType"), MessageBoxButtons.OK, MessageBoxIcon.Hand, MessageBoxDefaultButton.Button1)
             Return False
         Else
             Return True
@@ -27,12 +27,12 @@ Public Class CValidation
         ' they use the device type message texts.
         If CInt(a_args(0).DefaultValue) > CInt(a_args(0).Value) Then
             'Show error
-            Dim tfm As New CJaldetoPrivateGUITranslator(a_env)
+            Dim translator As New CJaldetoPrivateGUITranslator(a_env)
 
-            tfm.AddDictionaryFile(CLibTypes.PRIVATE_GDC_HELPERS_DICTIONARY_FILE_NAME)
-            tfm.RunTranslation(a_env.Language)
+            translator.AddDictionaryFile(CLibTypes.PRIVATE_GDC_HELPERS_DICTIONARY_FILE_NAME)
+            translator.RunTranslation(a_env.Language)
 
-            a_env.ShowMessage(tfm.GetEntry("msg_InvalidDeviceType"), tfm.GetEntry("cap_InvalidDeviceType"), MessageBoxButtons.OK, MessageBoxIcon.Hand, MessageBoxDefaultButton.Button1)
+            a_env.ShowMessage(translator.GetEntry("msg_InvalidDeviceType"), translator.GetEntry("cap_InvalidDeviceType"), MessageBoxButtons.OK, MessageBoxIcon.Hand, MessageBoxDefaultButton.Button1)
 
             Return False
         Else
@@ -46,12 +46,12 @@ Public Class CValidation
         If a_env.CurrentAction = TCurrentAction.enumValidate Then
             If a_args(0).Value <> a_args(1).Value Then
                 'Show error
-                Dim tfm As New CJaldetoPrivateGUITranslator(a_env)
+                Dim translator As New CJaldetoPrivateGUITranslator(a_env)
 
-                tfm.AddDictionaryFile(CLibTypes.PRIVATE_GDC_HELPERS_DICTIONARY_FILE_NAME)
-                tfm.RunTranslation(a_env.Language)
+                translator.AddDictionaryFile(CLibTypes.PRIVATE_GDC_HELPERS_DICTIONARY_FILE_NAME)
+                translator.RunTranslation(a_env.Language)
 
-                a_env.ShowMessage(tfm.GetEntry("msg_InvalidDeviceType"), tfm.GetEntry("cap_InvalidDeviceType"), MessageBoxButtons.OK, MessageBoxIcon.Hand, MessageBoxDefaultButton.Button1)
+                a_env.ShowMessage(translator.GetEntry("msg_InvalidDeviceType"), translator.GetEntry("cap_InvalidDeviceType"), MessageBoxButtons.OK, MessageBoxIcon.Hand, MessageBoxDefaultButton.Button1)
 
                 Return False
             Else
@@ -74,14 +74,14 @@ Public Class CValidation
         Try
             ' The translator is loaded before the check, so a dictionary failure lands in the
             ' catch and returns False even for an unlocked CT.
-            Dim tfm As New CJaldetoPrivateGUITranslator(a_env, CLibTypes.PRIVATE_GDC_HELPERS_DICTIONARY_FILE_NAME, False)
-            tfm.RunTranslation(a_env.Language)
+            Dim translator As New CJaldetoPrivateGUITranslator(a_env, CLibTypes.PRIVATE_GDC_HELPERS_DICTIONARY_FILE_NAME, False)
+            translator.RunTranslation(a_env.Language)
 
             ' Bit 7 (value 128) marks the CT as locked. It blocks only during validation, so other
             ' actions pass even when the CT is locked.
             If a_env.CurrentAction = TCurrentAction.enumValidate AndAlso (a_args(0).IntValue And 128) = 128 Then
                 'CT is locked
-                a_env.ShowMessage(tfm.GetEntry("MSG_CTLock"), tfm.GetEntry("CAP_CTLock"), _
+                a_env.ShowMessage(translator.GetEntry("MSG_CTLock"), translator.GetEntry("CAP_CTLock"), _
                     MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
                 Return False
             Else

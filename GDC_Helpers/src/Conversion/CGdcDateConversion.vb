@@ -18,7 +18,7 @@ Public Class CGdcDateConversion
     ''' month, then day. For example, 2024-03-05 gives year 07E8, swapped to E807, so the result is
     ''' "E8070305".
     ''' </summary>
-    Private Shared Function ISO8601_Date(ByVal d As Date) As String
+    Private Shared Function DateToHex(ByVal d As Date) As String
         Try
             Dim sYear As String = d.Year.ToString("X")
             ' Padding to four digits gives the byte swap below two full bytes to work with.
@@ -67,11 +67,11 @@ Public Class CGdcDateConversion
                 ' The padded parts are parsed with invariant culture, so the result does not
                 ' depend on the user's regional settings.
                 Dim tmp As Date = Date.Parse(sYear + "-" + sMonth + "-" + sDay, DateTimeFormatInfo.InvariantInfo)
-                Return ISO8601_Date(tmp)
+                Return DateToHex(tmp)
 
             Catch ex As Exception
                 ' Unparsable text falls back to today's date instead of an error.
-                Return ISO8601_Date(Now)
+                Return DateToHex(Now)
             End Try
         Else
             'HEX to Text
@@ -104,8 +104,8 @@ Public Class CGdcDateConversion
     ''' <remarks></remarks>
     Public Shared Function CheckGDCDateRange(ByVal a_args() As IFunctionArgument, ByVal a_env As IAppEnvironment) As Boolean
         Try
-            Dim tfm As New CJaldetoPrivateGUITranslator(a_env, CLibTypes.PRIVATE_GDC_HELPERS_DICTIONARY_FILE_NAME, True)
-            tfm.RunTranslation(a_env.Language)
+            Dim translator As New CJaldetoPrivateGUITranslator(a_env, CLibTypes.PRIVATE_GDC_HELPERS_DICTIONARY_FILE_NAME, True)
+            translator.RunTranslation(a_env.Language)
 
             Dim sYear As String = CInt("&H" + a_args(0).Value.Substring(2, 2) + a_args(0).Value.Substring(0, 2)).ToString()
 
@@ -120,7 +120,7 @@ Public Class CGdcDateConversion
             ' below. That path sets the invalid flag but leaves ErrorMessage unchanged.
             If d.Year < 1900 Or d.Year > 9999 Then
                 a_args(0).ParameterFlags = a_args(0).ParameterFlags Or TParameterFlags.enumParameterInvalid
-                a_args(0).ErrorMessage = tfm.GetEntry("InvalidYear") & vbCrLf & tfm.GetEntry("RangeYear")
+                a_args(0).ErrorMessage = translator.GetEntry("InvalidYear") & vbCrLf & translator.GetEntry("RangeYear")
                 Return False
             Else
                 a_args(0).ParameterFlags = a_args(0).ParameterFlags And Not TParameterFlags.enumParameterInvalid
